@@ -73,7 +73,7 @@ Public Class Form1
             End If
         Next
         Dim proc As New Process()
-        proc.StartInfo.WorkingDirectory = Application.StartupPath & "\gafdump\"
+        proc.StartInfo.WorkingDirectory = Application.StartupPath & "\gafdump"
         proc.StartInfo.FileName = Application.StartupPath & "\GAFDump.exe"
         proc.StartInfo.Arguments = "-b"
         proc.StartInfo.UseShellExecute = False
@@ -86,10 +86,10 @@ Public Class Form1
         Dim outputContent As String
         outputStream = proc.StandardOutput()
         ' ReadToEnd blocks until GAFDump closes its output, so the redirected pipe cannot fill and
-        ' stall it. The text is read only to drain the pipe, and Kill covers a process still alive
-        ' afterwards.
+        ' stall it. The text is read only to drain the pipe. GAFDump may not be reaped yet when its
+        ' output closes, so it is waited for, and Kill covers a process still running after that.
         outputContent = outputStream.ReadToEnd()
-        If Not proc.HasExited Then
+        If Not proc.WaitForExit(5000) Then
             proc.Kill()
         End If
         outputStream.Close()
@@ -411,7 +411,7 @@ Public Class Form1
             fil = CType(fileList.Item(I), fileR)
             Dim DirName As String = (Application.StartupPath & "\units\")
             Dim oname As String = fil.fileName.Substring(DirName.Length)
-            Dim shortFname As String = oname.Split("\")(oname.Split("\").Length - 1)
+            Dim shortFname As String = oname.Split(Path.DirectorySeparatorChar)(oname.Split(Path.DirectorySeparatorChar).Length - 1)
             Dim shortDname As String = fil.fileName.Substring(DirName.Length).Substring(0, fil.fileName.Substring(DirName.Length).Length - shortFname.Length)
             Dim percDone As Integer = ((100 / fileList.Count) * I)
             barConvertProgress.Value = percDone
@@ -420,7 +420,7 @@ Public Class Form1
             barConvertProgress.Refresh()
 
             If fil.isDir Then
-                Directory.CreateDirectory(Application.StartupPath & "\base\" & shortFname)
+                Directory.CreateDirectory(Application.StartupPath & "\base\" & oname)
             Else
                 Dim newFname As String = shortFname
                 ' If a file with this name is already in base, underscores are prefixed until the

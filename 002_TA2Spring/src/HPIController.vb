@@ -16,11 +16,11 @@ Public Class HPIController
         proc.StartInfo.RedirectStandardError = False
         proc.Start()
         Dim output As StreamReader = proc.StandardOutput
-        ' All output is read before the exit check, so Kill only reaches a process still running
-        ' after it closed its output.
+        ' All output is read first. The tool may not be reaped yet when its output closes, so it is
+        ' waited for, and Kill only reaches a process still running after that.
         Dim strOut As String = output.ReadToEnd()
 
-        If proc.HasExited = False Then
+        If Not proc.WaitForExit(5000) Then
             proc.Kill()
         End If
 
@@ -111,7 +111,7 @@ Public Class HPIController
             Return False
         End If
 
-        Dim rtn As String = RunCommand("e", """" + HPIFileName + """", fileName, """" + extFile + """")
+        Dim rtn As String = RunCommand("e", """" + HPIFileName + """", """" + fileName + """", """" + extFile + """")
 
         ' Counts as success only when the reply is exactly three space-separated tokens and the
         ' third starts with SUCCESS.

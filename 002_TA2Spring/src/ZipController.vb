@@ -63,7 +63,7 @@ Module ZipController
             End If
         End While
 
-        If proc1.HasExited = False Then
+        If Not proc1.WaitForExit(5000) Then
             proc1.Kill()
         End If
 
@@ -88,7 +88,7 @@ Module ZipController
         proc2.Start()
         Dim output As StreamReader = proc2.StandardOutput
         Dim strReturn As String = output.ReadToEnd
-        If proc2.HasExited = False Then
+        If Not proc2.WaitForExit(5000) Then
             proc2.Kill()
         End If
 
@@ -156,7 +156,7 @@ Module ZipController
             End If
         End While
 
-        If proc2.HasExited = False Then
+        If Not proc2.WaitForExit(5000) Then
             proc2.Kill()
         End If
 
@@ -221,7 +221,7 @@ Module ZipController
             End If
         End While
 
-        If proc3.HasExited = False Then
+        If Not proc3.WaitForExit(5000) Then
             proc3.Kill()
         End If
 

@@ -1,8 +1,8 @@
 ' Stand-in for zipit.exe, which TA2Spring starts inside the folder to pack.
 '   zipit "<zip>" "<folder or file>" ...
-' System.IO.Compression writes <zip> with each file given and every file under each folder given,
-' named relative to the working folder with "/" separators. It prints one header line, then one
-' line per file added, as ZipController.ZipAll reads them.
+' System.IO.Compression writes <zip> with each file given and each folder given with everything under
+' it, named relative to the working folder with "/" separators and folders ending in "/". It prints
+' one header line, then one line per entry added, as ZipController.ZipAll reads them.
 Imports System.IO
 Imports System.IO.Compression
 
@@ -13,10 +13,16 @@ Module Zipit
         Using archive As ZipArchive = Compression.ZipFile.Open(Path.GetFullPath(args(0)), ZipArchiveMode.Create)
             For Each name As String In args.Skip(1)
                 Dim fullName As String = Path.GetFullPath(name)
-                Dim files() As String = If(Directory.Exists(fullName), Directory.GetFiles(fullName, "*", SearchOption.AllDirectories), {fullName})
-                For Each file As String In files
-                    Dim entryName As String = file.Substring(here.Length + 1).Replace(Path.DirectorySeparatorChar, "/"c)
-                    archive.CreateEntryFromFile(file, entryName)
+                Dim entries() As String = {fullName}
+                If Directory.Exists(fullName) Then entries = entries.Concat(Directory.GetFileSystemEntries(fullName, "*", SearchOption.AllDirectories)).ToArray()
+                For Each entry As String In entries
+                    Dim entryName As String = entry.Substring(here.Length + 1).Replace(Path.DirectorySeparatorChar, "/"c)
+                    If Directory.Exists(entry) Then
+                        entryName &= "/"
+                        archive.CreateEntry(entryName)
+                    Else
+                        archive.CreateEntryFromFile(entry, entryName)
+                    End If
                     Console.WriteLine("  adding: " & entryName)
                 Next
             Next
