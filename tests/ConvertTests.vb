@@ -24,8 +24,8 @@ Public Class ConvertTests
     ''' and a target that already exists. What a failed run left beside the program is removed.
     ''' </summary>
     Private Shared Function NewForm(ByVal ufoRoot() As Object, Optional ByVal compressed As String = "") As Form1
-        For Each folder As String In {Work, Application.StartupPath & "/units", Application.StartupPath & "/base"}
-            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        For Each leftover As String In {Work, Application.StartupPath & "/units", Application.StartupPath & "/base"}
+            If Directory.Exists(leftover) Then Directory.Delete(leftover, True)
         Next
         Directory.CreateDirectory(Work)
         WriteZip(Path.Combine(Work, "base.sdz"),

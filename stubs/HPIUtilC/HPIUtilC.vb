@@ -24,11 +24,11 @@ Module HPIUtilC
     Sub Main(ByVal args() As String)
         Try
             data = File.ReadAllBytes(args(1))
-            If Text.Encoding.ASCII.GetString(data, 0, 4) <> "HAPI" OrElse Int(12) <> 0 Then
+            If Text.Encoding.ASCII.GetString(data, 0, 4) <> "HAPI" OrElse Int32At(12) <> 0 Then
                 Reply("FAILED unreadable")
                 Return
             End If
-            Dim all As List(Of Entry) = Entries(Int(16), "", True)
+            Dim all As List(Of Entry) = Entries(Int32At(16), "", True)
             Select Case args(0)
                 Case "la"
                     List(all)
@@ -43,7 +43,7 @@ Module HPIUtilC
         End Try
     End Sub
 
-    Private Function Int(ByVal offset As Integer) As Integer
+    Private Function Int32At(ByVal offset As Integer) As Integer
         Return BitConverter.ToInt32(data, offset)
     End Function
 
@@ -52,13 +52,13 @@ Module HPIUtilC
     ''' </summary>
     Private Function Entries(ByVal folderOffset As Integer, ByVal prefix As String, ByVal deep As Boolean) As List(Of Entry)
         Dim result As New List(Of Entry)
-        For i As Integer = 0 To Int(folderOffset) - 1
-            Dim at As Integer = Int(folderOffset + 4) + i * 9
-            Dim nameEnd As Integer = Array.IndexOf(data, CByte(0), Int(at))
+        For i As Integer = 0 To Int32At(folderOffset) - 1
+            Dim at As Integer = Int32At(folderOffset + 4) + i * 9
+            Dim nameEnd As Integer = Array.IndexOf(data, CByte(0), Int32At(at))
             Dim e As Entry
-            e.path = prefix & Text.Encoding.ASCII.GetString(data, Int(at), nameEnd - Int(at))
+            e.path = prefix & Text.Encoding.ASCII.GetString(data, Int32At(at), nameEnd - Int32At(at))
             e.isDir = data(at + 8) = 1
-            e.dataOffset = Int(at + 4)
+            e.dataOffset = Int32At(at + 4)
             result.Add(e)
             If e.isDir And deep Then result.AddRange(Entries(e.dataOffset, e.path & "\", True))
         Next
@@ -72,7 +72,7 @@ Module HPIUtilC
     Private Sub List(ByVal found As List(Of Entry))
         If found.Count = 0 Then Reply("EMPTY")
         For Each e As Entry In found
-            Reply(If(e.isDir, "DIR 0 ", "FILE " & Int(e.dataOffset + 4) & " ") & e.path)
+            Reply(If(e.isDir, "DIR 0 ", "FILE " & Int32At(e.dataOffset + 4) & " ") & e.path)
         Next
     End Sub
 
@@ -84,8 +84,8 @@ Module HPIUtilC
         ElseIf data(e.dataOffset + 8) <> 0 Then
             Reply("FAILED compressed")
         Else
-            Dim bytes(Int(e.dataOffset + 4) - 1) As Byte
-            Array.Copy(data, Int(e.dataOffset), bytes, 0, bytes.Length)
+            Dim bytes(Int32At(e.dataOffset + 4) - 1) As Byte
+            Array.Copy(data, Int32At(e.dataOffset), bytes, 0, bytes.Length)
             File.WriteAllBytes(target, bytes)
             Reply("Extracted " & bytes.Length & " SUCCESS")
         End If
