@@ -110,7 +110,7 @@ Public Class ConvertTests
             ' Abort once the base is unpacked, while the worker extracts the units.
             SpinWait.SpinUntil(Function() Directory.Exists(Application.StartupPath & "/units"), 10000)
             form.btnConvert.PerformClick()
-            form.proc.Join()
+            Assert.True(form.proc.Join(10000))
             Assert.Equal("Aborted", form.barConvertProgress.Caption)
             Assert.Equal("old archive", File.ReadAllText(Target))
             Assert.Equal("Convert", form.btnConvert.Text)
