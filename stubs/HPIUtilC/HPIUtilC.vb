@@ -54,9 +54,9 @@ Module HPIUtilC
         Dim result As New List(Of Entry)
         For i As Integer = 0 To Int32At(folderOffset) - 1
             Dim at As Integer = Int32At(folderOffset + 4) + i * 9
-            Dim nameEnd As Integer = Array.IndexOf(data, CByte(0), Int32At(at))
+            Dim nameAt As Integer = Int32At(at)
             Dim e As Entry
-            e.path = prefix & Text.Encoding.ASCII.GetString(data, Int32At(at), nameEnd - Int32At(at))
+            e.path = prefix & Text.Encoding.ASCII.GetString(data, nameAt, Array.IndexOf(data, CByte(0), nameAt) - nameAt)
             e.isDir = data(at + 8) = 1
             e.dataOffset = Int32At(at + 4)
             result.Add(e)

@@ -14,11 +14,12 @@ Module Unzip
         Console.WriteLine()
         Console.WriteLine("      #    Packed    Length  Ratio        Date  Time   Name")
         Console.WriteLine("-------  --------  --------  -----  ---------- -----  ----")
+        Dim extractDir As String = If(listOnly, "", Path.GetFullPath(args(2)))
         Using archive As ZipArchive = Compression.ZipFile.OpenRead(zipFile)
             Dim index As Integer = 0
             For Each entry As ZipArchiveEntry In archive.Entries
                 If listOnly OrElse args.Length < 4 OrElse entry.FullName = args(3) Then
-                    If Not listOnly Then Extract(entry, Path.Combine(Path.GetFullPath(args(2)), entry.FullName))
+                    If Not listOnly Then Extract(entry, Path.Combine(extractDir, entry.FullName))
                     index += 1
                     Dim ratio As Integer = If(entry.Length = 0, 0, 100 - entry.CompressedLength * 100 \ entry.Length)
                     Console.WriteLine("{0,7}  {1,8}  {2,8}  {3,4}%  {4:yyyy-MM-dd HH:mm}  {5}", index, entry.CompressedLength, entry.Length, ratio, entry.LastWriteTime, entry.FullName)
