@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Threading
 
 Public Class ConvertTests
     Private Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "ta2spring-tests")
@@ -24,6 +23,8 @@ Public Class ConvertTests
     ''' and a target that already exists. What a failed run left beside the program is removed.
     ''' </summary>
     Private Shared Function NewForm(ByVal ufoRoot() As Object, Optional ByVal compressed As String = "") As Form1
+        ' A control touched from another thread throws, as it does on .NET under a debugger.
+        Control.CheckForIllegalCrossThreadCalls = True
         For Each leftover As String In {Work, Application.StartupPath & "/units", Application.StartupPath & "/base"}
             If Directory.Exists(leftover) Then Directory.Delete(leftover, True)
         Next
@@ -43,6 +44,19 @@ Public Class ConvertTests
         Return form
     End Function
 
+    ''' <summary>
+    ''' Shows the form and clicks Convert, then lets the worker's updates through until done holds.
+    ''' </summary>
+    Private Shared Sub ClickConvertUntil(ByVal form As Form1, ByVal done As Func(Of Boolean))
+        form.Show()
+        form.btnConvert.Enabled = True
+        form.btnConvert.PerformClick()
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        While Not done() And watch.ElapsedMilliseconds < 20000
+            Application.DoEvents()
+        End While
+    End Sub
+
     Private Shared Sub AssertCleanedUp()
         Assert.False(Directory.Exists(Application.StartupPath & "/units"))
         Assert.False(Directory.Exists(Application.StartupPath & "/base"))
@@ -51,13 +65,13 @@ Public Class ConvertTests
     <Fact>
     Public Sub ConvertMergesTheUnitsIntoTheBaseMod()
         Using form As Form1 = NewForm(Folder(
-                "units", Folder("armcom.fbi", "new commander", "armfoo.fbi", "foo"),
+                "units", Folder("armcom.fbi", "new commander", "armfoo.fbi", "foo", "arm bar.fbi", "bar"),
                 "weapons", Folder("armfoo.tdf", Lines("[A]", "{", "range=1;", "}", "[B]", "{", "startvelocity=3;", "}", "[C]", "{", "[D]", "{", "startvelocity=1;", "}", "}")),
                 "anims", Folder("armfoo.gaf", "gaf"),
                 "textures", Folder("armtex.gaf", "gaf"),
                 "gamedata", Folder("help.tdf", "help", "sidedata.tdf", "sides"),
                 "features", Folder("corpses", Folder("armfoo_dead.tdf", "dead"))))
-            form.ConvertTA2Spring()
+            ClickConvertUntil(form, Function() Not form.proc.IsAlive)
             Assert.Equal("Finished", form.barConvertProgress.Caption)
         End Using
         Dim archive As Dictionary(Of String, String) = ReadZip(Target)
@@ -67,6 +81,7 @@ Public Class ConvertTests
         Assert.Equal("base commander", archive("units/armcom.fbi"))
         Assert.Equal("new commander", archive("units/_armcom.fbi"))
         Assert.Equal("base beep", archive("sounds/beep6.wav"))
+        Assert.Equal("bar", archive("units/arm bar.fbi"))
         Dim names As New List(Of String)(archive.Keys)
         For Each name As String In {"sounds/beep4.wav", "sounds/button9.wav", "sounds/_beep6.wav", "units/armfoo.fbi", "anims/armfoo.bmp",
                                     "UnitTextures/tatex/armtex.bmp", "gamedata/sidedata.tdf", "features/corpses/armfoo_dead.tdf"}
@@ -79,22 +94,30 @@ Public Class ConvertTests
 
     ''' <summary>
     ''' An entry that climbs out of units is written nowhere, and a compressed one is not
-    ''' extracted; the other entries still reach the archive.
+    ''' extracted; the other entries still reach the archive, also from a package without
+    ''' weapons, anims or textures.
     ''' </summary>
     <Fact>
     Public Sub EntriesThatFailAreLeftOut()
         Using form As Form1 = NewForm(Folder(
                 "..", Folder("escaped.fbi", "outside"),
-                "weapons", Folder("armfoo.tdf", Lines("[A]", "{", "startvelocity=3;", "}"), "packed.tdf", "packed"),
-                "anims", Folder(), "textures", Folder()), "packed.tdf")
-            form.ConvertTA2Spring()
+                "units", Folder("armfoo.fbi", "foo", "packed.fbi", "packed")), "packed.fbi")
+            ClickConvertUntil(form, Function() Not form.proc.IsAlive)
             Assert.Equal("Finished", form.barConvertProgress.Caption)
         End Using
         Dim names As New List(Of String)(ReadZip(Target).Keys)
-        Assert.Contains("weapons/armfoo.tdf", names)
+        Assert.Contains("units/armfoo.fbi", names)
         Assert.DoesNotContain(names, Function(name) name.Contains("escaped") Or name.Contains("packed"))
         Assert.False(File.Exists(Application.StartupPath & "/escaped.fbi"))
         AssertCleanedUp()
+    End Sub
+
+    <Fact>
+    Public Sub ZipListingKeepsSpacesInNames()
+        Directory.CreateDirectory(Work)
+        WriteZip(Path.Combine(Work, "spaced.zip"), "read me.txt", "text")
+        Dim listed As ZipController.compressedFile = ZipController.GetFilesInZip(Path.Combine(Work, "spaced.zip"))(0)
+        Assert.Equal("read me.txt", listed.fileName)
     End Sub
 
     ''' <summary>
@@ -103,15 +126,17 @@ Public Class ConvertTests
     <Fact>
     Public Sub ConvertClickedAgainAborts()
         Using form As Form1 = NewForm(Folder("weapons", Folder("armfoo.tdf", Lines("[A]", "{", "}"), "armbar.tdf", Lines("[B]", "{", "}")), "anims", Folder(), "textures", Folder()))
-            form.Show()
-            form.btnConvert.Enabled = True
-            form.btnConvert.PerformClick()
+            ' Abort once the base is unpacked and the worker's next update has waited half a second
+            ' for this thread.
+            ClickConvertUntil(form, Function() Directory.Exists(Application.StartupPath & "/units"))
+            Threading.Thread.Sleep(500)
             Assert.Equal("Abort", form.btnConvert.Text)
-            ' Abort once the base is unpacked, while the worker extracts the units.
-            SpinWait.SpinUntil(Function() Directory.Exists(Application.StartupPath & "/units"), 10000)
             form.btnConvert.PerformClick()
             Assert.True(form.proc.Join(10000))
+            ' The update the worker had left for the form's thread does not undo the abort.
+            Application.DoEvents()
             Assert.Equal("Aborted", form.barConvertProgress.Caption)
+            Assert.Equal(Color.Red, form.barConvertProgress.ColorProgressBar)
             Assert.Equal("old archive", File.ReadAllText(Target))
             Assert.Equal("Convert", form.btnConvert.Text)
             Assert.True(form.btnConvert.Enabled And form.btnAddFile.Enabled And form.txtMODName.Enabled And form.btnClose.Enabled)

@@ -26,8 +26,8 @@ Public Class Form1Tests
     End Sub
 
     ''' <summary>
-    ''' "-" removes the selected file. Convert needs a file and both paths chosen, and the other
-    ''' steps are disabled once the list is empty.
+    ''' "-" removes the selected file, and nothing while none is selected. Convert needs a file and
+    ''' both paths chosen, and the other steps are disabled once the list is empty.
     ''' </summary>
     <Fact>
     Public Sub RemovingFilesUpdatesTheSteps()
@@ -41,6 +41,9 @@ Public Class Form1Tests
             form.btnDelFile.PerformClick()
             Assert.Equal({"b.ufo", "c.ufo"}, form.lstFiles.Items.Cast(Of String)())
             Assert.True(form.btnConvert.Enabled)
+            form.lstFiles.SelectedIndex = -1
+            form.btnDelFile.PerformClick()
+            Assert.Equal(2, form.lstFiles.Items.Count)
             form.txtBaseMod.Text = "<Select File>"
             form.lstFiles.SelectedIndex = 0
             form.btnDelFile.PerformClick()

@@ -30,7 +30,7 @@ Public Class Form1
     End Structure
 
     Private Sub btnDelFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelFile.Click
-        lstFiles.Items.RemoveAt(lstFiles.SelectedIndex)
+        If lstFiles.SelectedIndex <> -1 Then lstFiles.Items.RemoveAt(lstFiles.SelectedIndex)
         btnDelFile.Enabled = Not (lstFiles.Items.Count = 0)
         btnSelectSpring.Enabled = Not (lstFiles.Items.Count = 0)
         btnSelectBaseMod.Enabled = Not (lstFiles.Items.Count = 0)
@@ -60,9 +60,10 @@ Public Class Form1
     ''' Copies the top-level .gaf files of sourceDirectory into a scratch gafdump folder and runs
     ''' GAFDump.exe -b there. It then copies the resulting .bmp files into bmpDirectory and removes
     ''' the scratch folder. bmpDirectory must end with a backslash because names are appended
-    ''' directly. sourceDirectory must exist, or GetFiles throws.
+    ''' directly. A missing sourceDirectory has no .gaf files, so nothing is done.
     ''' </summary>
     Private Sub ConvertGAFFiles(ByVal currentStage As Integer, ByVal totalFixesRequired As Integer, ByVal sourceDirectory As String, ByVal bmpDirectory As String, Optional ByVal deleteFiles As Boolean = True)
+        If Not Directory.Exists(sourceDirectory) Then Exit Sub
         If Not Directory.Exists(Application.StartupPath & "\gafdump") Then
             Directory.CreateDirectory(Application.StartupPath & "\gafdump")
         End If
@@ -158,9 +159,12 @@ Public Class Form1
             proc.Start()
         Else
             ' The worker stops wherever it is, so the partly built units and base folders are
-            ' deleted below.
+            ' deleted below, once it has stopped and the update it had queued for this thread has
+            ' run.
             proc.Abort()
             btnConvert.Enabled = False
+            proc.Join()
+            Application.DoEvents()
             Refresh()
             lblWorkingFile.Text = ""
             lblWorkingFile.Refresh()
@@ -198,15 +202,15 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' This runs on the worker thread. Stage 1 unpacks the base mod into base, and stage 2 extracts
-    ''' every unit package into units. Stage 3 patches and converts, stage 4 moves units into base,
-    ''' and stage 5 zips base into the chosen archive.
+    ''' This runs on the worker thread and sets the form's controls through Invoke. Stage 1 unpacks
+    ''' the base mod into base, and stage 2 extracts every unit package into units. Stage 3 patches
+    ''' and converts, stage 4 moves units into base, and stage 5 zips base into the chosen archive.
     ''' </summary>
     Public Sub ConvertTA2Spring()
         Dim hpicontrol As New HPIController
-        barConvertProgress.ColorProgressBar = Color.Green
-        barConvertProgress.Caption = "Starting..."
-        barConvertProgress.Refresh()
+        Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Green)
+        Invoke(Sub() barConvertProgress.Caption = "Starting...")
+        Invoke(Sub() barConvertProgress.Refresh())
 
         Dim psyd As ArrayList = ZipController.GetFilesInZip(txtBaseMod.Text)
 
@@ -228,31 +232,31 @@ Public Class Form1
                 ' package 1 and entry 2 of 4, the value is 50*1 + 50/4*2 = 75. An empty package
                 ' never enters this loop, so Count = 0 is never a divisor.
                 Dim percDone As Integer = ((100 / lstFiles.Items.Count) * cProgram + (100 / lstFiles.Items.Count) / Files2.Count * cSubProgram)
-                barConvertProgress.Value = percDone
-                barConvertProgress.Caption = "(2/5) Extract Units... " & percDone & "%"
+                Invoke(Sub() barConvertProgress.Value = percDone)
+                Invoke(Sub() barConvertProgress.Caption = "(2/5) Extract Units... " & percDone & "%")
                 ' Entries whose resolved path falls outside units\, such as ones climbing with
                 ' "..\", are never written. The bar turns red and the entry name stays on show.
                 If Not IsInsideFolder(Application.StartupPath & "\units\", Application.StartupPath & "\units\" + Files2.Item(cSubProgram).fileName) Then
-                    lblWorkingFile.Text = Files2.Item(cSubProgram).fileName
-                    barConvertProgress.ColorProgressBar = Color.Red
+                    Invoke(Sub() lblWorkingFile.Text = Files2.Item(cSubProgram).fileName)
+                    Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Red)
                 ElseIf Files2.Item(cSubProgram).IsDir Then
-                    lblWorkingFile.Text = Files2.Item(cSubProgram).fileName
+                    Invoke(Sub() lblWorkingFile.Text = Files2.Item(cSubProgram).fileName)
 
                     hpicontrol.RecurCreateFolder(Application.StartupPath & "\units\" + Files2.Item(cSubProgram).fileName, False)
-                    barConvertProgress.ColorProgressBar = Color.Green
+                    Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Green)
                 Else
-                    lblWorkingFile.Text = Files2.Item(cSubProgram).fileName
+                    Invoke(Sub() lblWorkingFile.Text = Files2.Item(cSubProgram).fileName)
                     If hpicontrol.ExtractFile(fileName, Files2.Item(cSubProgram).fileName, Application.StartupPath & "\units\" + Files2.Item(cSubProgram).fileName) = False Then
-                        barConvertProgress.ColorProgressBar = Color.Red
+                        Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Red)
                     Else
-                        barConvertProgress.ColorProgressBar = Color.Green
+                        Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Green)
                     End If
                 End If
-                Refresh()
+                Invoke(Sub() Refresh())
             Next
         Next
-        lblWorkingFile.Text = ""
-        lblWorkingFile.Refresh()
+        Invoke(Sub() lblWorkingFile.Text = "")
+        Invoke(Sub() lblWorkingFile.Refresh())
 
         ' There are four fix steps (weapons, modinfo, gamedata, sounds), each worth 25%. After two
         ' steps the bar shows 100/4*2 = 50. Texture conversion then sets 100 directly.
@@ -260,14 +264,15 @@ Public Class Form1
         
         Dim curFix As Integer = 0
         Dim dirInf, dirInfo2 As DirectoryInfo
-        barConvertProgress.Value = (100 / totalFixesRequired) * curFix
-        barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%"
+        Invoke(Sub() barConvertProgress.Value = (100 / totalFixesRequired) * curFix)
+        Invoke(Sub() barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%")
 
         'Fix emptyness
         dirInf = New DirectoryInfo(Application.StartupPath & "\units\weapons")
         Dim tdfFile As FileInfo
 
-        ' The units\weapons folder must exist, or GetFiles throws and the worker stops.
+        ' A package without weapons gets an empty units\weapons, so GetFiles has a folder to list.
+        If Not dirInf.Exists Then dirInf.Create()
         For Each tdfFile In dirInf.GetFiles("*.tdf")
             Dim inpfile, outfile As StreamReader
             Dim ist, ost As StreamWriter
@@ -309,8 +314,8 @@ Public Class Form1
             File.Move(tdfFile.FullName & ".new", tdfFile.FullName)
         Next
         curFix += 1
-        barConvertProgress.Value = (100 / totalFixesRequired) * curFix
-        barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%"
+        Invoke(Sub() barConvertProgress.Value = (100 / totalFixesRequired) * curFix)
+        Invoke(Sub() barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%")
 
         'Adjust modinfo.tdf
         Dim inpfile2 As StreamReader
@@ -354,8 +359,8 @@ Public Class Form1
         File.Delete(Application.StartupPath & "\base\modinfo.tdf")
         File.Move(Application.StartupPath & "\base\modinfo.tdf.new", Application.StartupPath & "\base\modinfo.tdf")
         curFix += 1
-        barConvertProgress.Value = (100 / totalFixesRequired) * curFix
-        barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%"
+        Invoke(Sub() barConvertProgress.Value = (100 / totalFixesRequired) * curFix)
+        Invoke(Sub() barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%")
 
         'Remove unneeded game_data files
         If Directory.Exists(Application.StartupPath & "\units\gamedata\") Then
@@ -366,8 +371,8 @@ Public Class Form1
             If File.Exists(Application.StartupPath & "\units\gamedata\version.tdf") Then File.Delete(Application.StartupPath & "\units\gamedata\version.tdf")
         End If
         curFix += 1
-        barConvertProgress.Value = (100 / totalFixesRequired) * curFix
-        barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%"
+        Invoke(Sub() barConvertProgress.Value = (100 / totalFixesRequired) * curFix)
+        Invoke(Sub() barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%")
 
         'Fix missing sounds
         If Not Directory.Exists(Application.StartupPath & "\units\sounds\") Then Directory.CreateDirectory(Application.StartupPath & "\units\sounds\")
@@ -387,8 +392,8 @@ Public Class Form1
                       Application.StartupPath & "\units\sounds\button9.wav")
         End If
         curFix += 1
-        barConvertProgress.Value = (100 / totalFixesRequired) * curFix
-        barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%"
+        Invoke(Sub() barConvertProgress.Value = (100 / totalFixesRequired) * curFix)
+        Invoke(Sub() barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%")
 
         'Convert GAFF files
         If Not Directory.Exists(Application.StartupPath & "\units\UnitTextures") Then Directory.CreateDirectory(Application.StartupPath & "\units\UnitTextures")
@@ -400,9 +405,9 @@ Public Class Form1
         ' passes delete the source .gaf files.
         ConvertGAFFiles(curFix, totalFixesRequired, Application.StartupPath & "\units\anims", Application.StartupPath & "\units\anims\", True)
         ConvertGAFFiles(curFix, totalFixesRequired, Application.StartupPath & "\units\textures", Application.StartupPath & "\units\UnitTextures\tatex\", True)
-        barConvertProgress.Caption = "(3/5) Converting... " & 100 & "%"
-        barConvertProgress.Value = 100
-        barConvertProgress.Refresh()
+        Invoke(Sub() barConvertProgress.Caption = "(3/5) Converting... " & 100 & "%")
+        Invoke(Sub() barConvertProgress.Value = 100)
+        Invoke(Sub() barConvertProgress.Refresh())
 
         Dim I As Integer
         Dim fil As fileR
@@ -414,10 +419,10 @@ Public Class Form1
             Dim shortFname As String = oname.Split(Path.DirectorySeparatorChar)(oname.Split(Path.DirectorySeparatorChar).Length - 1)
             Dim shortDname As String = fil.fileName.Substring(DirName.Length).Substring(0, fil.fileName.Substring(DirName.Length).Length - shortFname.Length)
             Dim percDone As Integer = ((100 / fileList.Count) * I)
-            barConvertProgress.Value = percDone
-            barConvertProgress.ColorProgressBar = Color.Green
-            barConvertProgress.Caption = "(4/5) Compiling... " & barConvertProgress.Value & "%"
-            barConvertProgress.Refresh()
+            Invoke(Sub() barConvertProgress.Value = percDone)
+            Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Green)
+            Invoke(Sub() barConvertProgress.Caption = "(4/5) Compiling... " & barConvertProgress.Value & "%")
+            Invoke(Sub() barConvertProgress.Refresh())
 
             If fil.isDir Then
                 Directory.CreateDirectory(Application.StartupPath & "\base\" & oname)
@@ -443,30 +448,32 @@ Public Class Form1
         If File.Exists(txtSpringArchive.Text) Then File.Delete(txtSpringArchive.Text)
         File.Move(Application.StartupPath & "\base.zip", txtSpringArchive.Text)
 
-        barConvertProgress.ColorProgressBar = Color.Green
-        barConvertProgress.Caption = "Cleaning up..."
-        barConvertProgress.Refresh()
+        Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Green)
+        Invoke(Sub() barConvertProgress.Caption = "Cleaning up...")
+        Invoke(Sub() barConvertProgress.Refresh())
         If Directory.Exists(Application.StartupPath & "\units") Then Directory.Delete(Application.StartupPath & "\units", True)
         If Directory.Exists(Application.StartupPath & "\base") Then Directory.Delete(Application.StartupPath & "\base", True)
-        barConvertProgress.ColorProgressBar = Color.Green
-        barConvertProgress.Caption = "Finished"
-        barConvertProgress.Refresh()
-        runningConvertor = False
-        lstFiles.Enabled = True
-        btnAddFile.Enabled = True
-        btnDelFile.Enabled = Not (lstFiles.Items.Count = 0)
-        btnSelectSpring.Enabled = True
-        txtSpringArchive.Enabled = True
-        btnClose.Enabled = True
-        btnConvert.Text = "Convert"
-        btnConvert.Enabled = True
-        btnSelectBaseMod.Enabled = True
-        txtBaseMod.Enabled = True
-        txtMODName.Enabled = True
-        txtMODVersion.Enabled = True
-        txtMODDescription.Enabled = True
-        ControlBox = True
-        Refresh()
+        Invoke(Sub()
+                   barConvertProgress.ColorProgressBar = Color.Green
+                   barConvertProgress.Caption = "Finished"
+                   barConvertProgress.Refresh()
+                   runningConvertor = False
+                   lstFiles.Enabled = True
+                   btnAddFile.Enabled = True
+                   btnDelFile.Enabled = Not (lstFiles.Items.Count = 0)
+                   btnSelectSpring.Enabled = True
+                   txtSpringArchive.Enabled = True
+                   btnClose.Enabled = True
+                   btnConvert.Text = "Convert"
+                   btnConvert.Enabled = True
+                   btnSelectBaseMod.Enabled = True
+                   txtBaseMod.Enabled = True
+                   txtMODName.Enabled = True
+                   txtMODVersion.Enabled = True
+                   txtMODDescription.Enabled = True
+                   ControlBox = True
+                   Refresh()
+               End Sub)
     End Sub
 
     Private Function IsInsideFolder(ByVal baseDir As String, ByVal candidate As String) As Boolean

@@ -68,8 +68,9 @@ Public Class HPIController
                 f.isDir = infos(0).EndsWith("DIR")
                 f.fileSize = Convert.ToInt32(infos(1 + offset))
                 f.fileName = ""
-                ' Name tokens are joined without the spaces between them.
+                ' Name tokens are joined with the spaces between them.
                 For ii As Integer = 2 + offset To infos.Length - 1
+                    If ii > 2 + offset Then f.fileName = f.fileName + " "
                     f.fileName = f.fileName + infos(ii)
                 Next
 

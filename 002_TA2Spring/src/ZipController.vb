@@ -52,9 +52,10 @@ Module ZipController
                     ' size by implicit conversion. A non-numeric third token throws.
                     f.isDir = c(2) = "0"
                     f.fileSize = c(2)
-                    ' The name is built from the seventh token onward with spaces dropped. With
-                    ' fewer than seven tokens fileName stays Nothing.
+                    ' The name is built from the seventh token onward, one space between tokens.
+                    ' With fewer than seven tokens fileName stays Nothing.
                     For i As Integer = 4 + 2 To c.Count - 1
+                        If i > 4 + 2 Then f.fileName = f.fileName + " "
                         f.fileName = f.fileName + c(i)
                     Next
 
@@ -100,7 +101,7 @@ Module ZipController
     ''' Only totalFiles.Count is used, and it must be non-zero. result is never filled, so an empty
     ''' list is always returned.
     ''' </summary>
-    Public Function UnzipAll(ByVal zipFile As String, ByVal extractDir As String, ByVal totalFiles As ArrayList, ByRef progressBar As SmoothProgressBar.SmoothProgressBar, ByRef statusLabel As Label) As ArrayList
+    Public Function UnzipAll(ByVal zipFile As String, ByVal extractDir As String, ByVal totalFiles As ArrayList, ByVal progressBar As SmoothProgressBar.SmoothProgressBar, ByVal statusLabel As Label) As ArrayList
         Const LEADING_LINES As Integer = 4
         Dim proc2 As New Process()
         proc2.StartInfo.FileName = Application.StartupPath + "\unzip.exe"
@@ -137,19 +138,22 @@ Module ZipController
                 If c.Count >= 4 Then
                     Dim rtnFileName As String = ""
                     For i As Integer = 4 + 2 To c.Count - 1
+                        If i > 4 + 2 Then rtnFileName = rtnFileName + " "
                         rtnFileName = rtnFileName + c(i)
                     Next
 
                     ' This is floating division rounded to Integer. For 200 files at index 50, the
                     ' value is 100 / 200 * 50 = 25.
                     Dim value As Integer = 100 / totalFiles.Count * index
-                    progressBar.Value = value
-                    progressBar.Caption = "(1/5) Extract Base... " & value & "%"
-                    statusLabel.Text = rtnFileName
+                    ' The bar and label are set on the thread that made them, as this loop runs on
+                    ' the worker.
+                    progressBar.Invoke(Sub() progressBar.Value = value)
+                    progressBar.Invoke(Sub() progressBar.Caption = "(1/5) Extract Base... " & value & "%")
+                    statusLabel.Invoke(Sub() statusLabel.Text = rtnFileName)
                     ' The read loop blocks the calling thread, so these Refresh calls are what
                     ' redraw the bar and label.
-                    progressBar.Refresh()
-                    statusLabel.Refresh()
+                    progressBar.Invoke(Sub() progressBar.Refresh())
+                    statusLabel.Invoke(Sub() statusLabel.Refresh())
 
                     index = index + 1
                 End If
@@ -169,7 +173,7 @@ Module ZipController
     ''' zipit runs inside packDir with each top-level folder and file as a relative argument. This
     ''' keeps entry paths relative to packDir. packDir is resolved under the application folder.
     ''' </summary>
-    Public Function ZipAll(ByVal zipFile As String, ByVal packDir As String, ByVal totalFiles As ArrayList, ByRef progressBar As SmoothProgressBar.SmoothProgressBar, ByRef statusLabel As Label) As ArrayList
+    Public Function ZipAll(ByVal zipFile As String, ByVal packDir As String, ByVal totalFiles As ArrayList, ByVal progressBar As SmoothProgressBar.SmoothProgressBar, ByVal statusLabel As Label) As ArrayList
         Const LEADING_LINES As Integer = 1
         Dim proc3 As New Process()
         proc3.StartInfo.FileName = Application.StartupPath + "\zipit.exe"
@@ -206,16 +210,16 @@ Module ZipController
 
             If docLine IsNot Nothing Then
                 Dim value As Integer = 100 / totalFiles.Count * index
-                progressBar.Value = value
-                progressBar.Caption = "(5/5) Packing... " + index.ToString + "/" + totalFiles.Count.ToString
-                progressBar.Refresh()
+                progressBar.Invoke(Sub() progressBar.Value = value)
+                progressBar.Invoke(Sub() progressBar.Caption = "(5/5) Packing... " + index.ToString + "/" + totalFiles.Count.ToString)
+                progressBar.Invoke(Sub() progressBar.Refresh())
 
                 index = index + 1
                 ' For 10 files this fires once index reaches 9, and the method then waits for
                 ' zipit to exit.
                 If index >= totalFiles.Count - 1 Then
-                    progressBar.Caption = "(5/5) Saving file..."
-                    progressBar.Refresh()
+                    progressBar.Invoke(Sub() progressBar.Caption = "(5/5) Saving file...")
+                    progressBar.Invoke(Sub() progressBar.Refresh())
                     proc3.WaitForExit()
                 End If
             End If
