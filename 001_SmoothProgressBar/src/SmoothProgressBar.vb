@@ -78,6 +78,7 @@ Partial Public Class SmoothProgressBar
         ' clips its copy to the filled part, so the caption changes color where the fill ends.
         e.Graphics.DrawString(PrivateText, nFont, brushcolor, -sender.Location.X + pnlOuter.Width / 2, (sender.Height / 2) - 10, nSF)
         nFont.Dispose()
+        nSF.Dispose()
     End Function
     Private Sub pnlProgress_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlProgress.Paint
         drawtext(e, 14, DirectCast(sender, Panel), PrivateTextInFront)

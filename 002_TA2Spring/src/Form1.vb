@@ -41,7 +41,7 @@ Public Class Form1
     End Sub
 
     Private Sub btnAddFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddFile.Click
-        ofdSelectUFOFile.ShowDialog()
+        If ofdSelectUFOFile.ShowDialog() <> DialogResult.OK Then Exit Sub
         Dim x As String
         ' Paths are appended as chosen, so a file already in the list is added again.
         For Each x In ofdSelectUFOFile.FileNames
@@ -284,30 +284,35 @@ Public Class Form1
             Dim hasStartVelocity As Boolean = False
             ' linex is seeded so the loop is entered. ReadLine returns Nothing at the end of the
             ' file.
-            While Not (linex Is Nothing)
-                linex = inpfile.ReadLine()
-                If Not linex Is Nothing Then
-                    ' A section header is recognised only at depth 0, and only when the line has
-                    ' both brackets. Each new header resets the flag for the next block.
-                    If sectionLevel = 0 And Not linex.IndexOf("[") = -1 And Not linex.IndexOf("]") = -1 Then
-                        sectionName = linex.Trim("[").Trim("]")
-                        hasStartVelocity = False
+            Try
+                While Not (linex Is Nothing)
+                    linex = inpfile.ReadLine()
+                    If Not linex Is Nothing Then
+                        ' A section header is recognised only at depth 0, and only when the line has
+                        ' both brackets. Each new header resets the flag for the next block.
+                        If sectionLevel = 0 And Not linex.IndexOf("[") = -1 And Not linex.IndexOf("]") = -1 Then
+                            sectionName = linex.Trim("[").Trim("]")
+                            hasStartVelocity = False
+                        End If
+                        ' Only keys directly inside a top-level block count, so a startvelocity in a
+                        ' nested block does not stop the insert. IndexOf here is case-sensitive, so
+                        ' "StartVelocity" does not match.
+                        If Not linex.IndexOf("startvelocity") = -1 And sectionLevel = 1 Then hasStartVelocity = True
+                        ' This check runs before the depth drops for this brace, so only the closing
+                        ' brace of a top-level block triggers it. A block with no startvelocity gets
+                        ' "startvelocity = 0;" written just above its own closing line.
+                        If Not linex.IndexOf("}") = -1 And sectionLevel = 1 And Not hasStartVelocity Then ost.WriteLine("startvelocity = 0;")
+                        If linex.IndexOf("{") <> -1 Then sectionLevel += 1
+                        If linex.IndexOf("}") <> -1 Then sectionLevel -= 1
+                        ost.WriteLine(linex)
                     End If
-                    ' Only keys directly inside a top-level block count, so a startvelocity in a
-                    ' nested block does not stop the insert. IndexOf here is case-sensitive, so
-                    ' "StartVelocity" does not match.
-                    If Not linex.IndexOf("startvelocity") = -1 And sectionLevel = 1 Then hasStartVelocity = True
-                    ' This check runs before the depth drops for this brace, so only the closing
-                    ' brace of a top-level block triggers it. A block with no startvelocity gets
-                    ' "startvelocity = 0;" written just above its own closing line.
-                    If Not linex.IndexOf("}") = -1 And sectionLevel = 1 And Not hasStartVelocity Then ost.WriteLine("startvelocity = 0;")
-                    If linex.IndexOf("{") <> -1 Then sectionLevel += 1
-                    If linex.IndexOf("}") <> -1 Then sectionLevel -= 1
-                    ost.WriteLine(linex)
-                End If
-            End While
-            inpfile.Close()
-            ost.Close()
+                End While
+            Finally
+                ' Both files are closed even when the worker is aborted or fails here, so the
+                ' cleanup can delete them.
+                inpfile.Close()
+                ost.Close()
+            End Try
             ' The original is removed only after the patched copy has been fully written and
             ' closed.
             File.Delete(tdfFile.FullName)

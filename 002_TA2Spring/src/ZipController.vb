@@ -48,9 +48,9 @@ Module ZipController
                 ' Lines with fewer than four non-empty tokens are skipped.
                 If c.Count >= 4 Then
                     Dim f As compressedFile
-                    ' The third token both flags a directory when it is "0" and is stored as the
-                    ' size by implicit conversion. A non-numeric third token throws.
-                    f.isDir = c(2) = "0"
+                    ' A name ending in "/" flags a directory. The third token is stored as the size
+                    ' by implicit conversion, and a non-numeric third token throws.
+                    f.isDir = c(c.Count - 1).EndsWith("/")
                     f.fileSize = c(2)
                     ' The name is built from the seventh token onward, one space between tokens.
                     ' With fewer than seven tokens fileName stays Nothing.
