@@ -121,6 +121,26 @@ Public Class ConvertTests
     End Sub
 
     ''' <summary>
+    ''' Convert clicked again while a large base mod is unpacked stops unzip as well, so the
+    ''' clean-up can delete base.
+    ''' </summary>
+    <Fact>
+    Public Sub AbortWhileTheBaseIsUnpackedStopsUnzip()
+        Using form As Form1 = NewForm(Folder())
+            Dim namesAndTexts As New List(Of String)
+            For i As Integer = 1 To 3000
+                namesAndTexts.AddRange({"units/unit" & i & ".fbi", New String("u"c, 2000)})
+            Next
+            WriteZip(Path.Combine(Work, "big.sdz"), namesAndTexts.ToArray())
+            form.txtBaseMod.Text = Path.Combine(Work, "big.sdz")
+            ClickConvertUntil(form, Function() form.barConvertProgress.Value >= 10)
+            form.btnConvert.PerformClick()
+            Assert.Equal("Aborted", form.barConvertProgress.Caption)
+            AssertCleanedUp()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Convert clicked again while the worker runs aborts it and clears up after it.
     ''' </summary>
     <Fact>

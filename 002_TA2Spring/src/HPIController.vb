@@ -18,7 +18,15 @@ Public Class HPIController
         Dim output As StreamReader = proc.StandardOutput
         ' All output is read first. The tool may not be reaped yet when its output closes, so it is
         ' waited for, and Kill only reaches a process still running after that.
-        Dim strOut As String = output.ReadToEnd()
+        Dim strOut As String = ""
+        Try
+            strOut = output.ReadToEnd()
+        Catch ex As Threading.ThreadAbortException
+            ' An aborted conversion stops the tool too, so it writes nothing into a folder that is
+            ' being deleted.
+            If Not proc.HasExited Then proc.Kill()
+            proc.WaitForExit()
+        End Try
 
         If Not proc.WaitForExit(5000) Then
             proc.Kill()

@@ -125,40 +125,47 @@ Module ZipController
         docLine = "a"
 
         Dim index As Integer
-        While (docLine IsNot Nothing)
-            docLine = output.ReadLine()
-            If docLine IsNot Nothing Then
-                Dim s() As String = docLine.Split(" ")
-                Dim c As New ArrayList
-                For i As Integer = 0 To s.Length - 1
-                    If s(i) <> "" Then
-                        c.Add(s(i))
-                    End If
-                Next
-                If c.Count >= 4 Then
-                    Dim rtnFileName As String = ""
-                    For i As Integer = 4 + 2 To c.Count - 1
-                        If i > 4 + 2 Then rtnFileName = rtnFileName + " "
-                        rtnFileName = rtnFileName + c(i)
+        Try
+            While (docLine IsNot Nothing)
+                docLine = output.ReadLine()
+                If docLine IsNot Nothing Then
+                    Dim s() As String = docLine.Split(" ")
+                    Dim c As New ArrayList
+                    For i As Integer = 0 To s.Length - 1
+                        If s(i) <> "" Then
+                            c.Add(s(i))
+                        End If
                     Next
+                    If c.Count >= 4 Then
+                        Dim rtnFileName As String = ""
+                        For i As Integer = 4 + 2 To c.Count - 1
+                            If i > 4 + 2 Then rtnFileName = rtnFileName + " "
+                            rtnFileName = rtnFileName + c(i)
+                        Next
 
-                    ' This is floating division rounded to Integer. For 200 files at index 50, the
-                    ' value is 100 / 200 * 50 = 25.
-                    Dim value As Integer = 100 / totalFiles.Count * index
-                    ' The bar and label are set on the thread that made them, as this loop runs on
-                    ' the worker.
-                    progressBar.Invoke(Sub() progressBar.Value = value)
-                    progressBar.Invoke(Sub() progressBar.Caption = "(1/5) Extract Base... " & value & "%")
-                    statusLabel.Invoke(Sub() statusLabel.Text = rtnFileName)
-                    ' The read loop blocks the calling thread, so these Refresh calls are what
-                    ' redraw the bar and label.
-                    progressBar.Invoke(Sub() progressBar.Refresh())
-                    statusLabel.Invoke(Sub() statusLabel.Refresh())
+                        ' This is floating division rounded to Integer. For 200 files at index 50, the
+                        ' value is 100 / 200 * 50 = 25.
+                        Dim value As Integer = 100 / totalFiles.Count * index
+                        ' The bar and label are set on the thread that made them, as this loop runs on
+                        ' the worker.
+                        progressBar.Invoke(Sub() progressBar.Value = value)
+                        progressBar.Invoke(Sub() progressBar.Caption = "(1/5) Extract Base... " & value & "%")
+                        statusLabel.Invoke(Sub() statusLabel.Text = rtnFileName)
+                        ' The read loop blocks the calling thread, so these Refresh calls are what
+                        ' redraw the bar and label.
+                        progressBar.Invoke(Sub() progressBar.Refresh())
+                        statusLabel.Invoke(Sub() statusLabel.Refresh())
 
-                    index = index + 1
+                        index = index + 1
+                    End If
                 End If
-            End If
-        End While
+            End While
+        Catch ex As Threading.ThreadAbortException
+            ' An aborted conversion stops unzip too, so it writes nothing into extractDir while
+            ' that is deleted.
+            If Not proc2.HasExited Then proc2.Kill()
+            proc2.WaitForExit()
+        End Try
 
         If Not proc2.WaitForExit(5000) Then
             proc2.Kill()
@@ -205,25 +212,32 @@ Module ZipController
         docLine = "a"
 
         Dim index As Integer
-        While (docLine IsNot Nothing)
-            docLine = output.ReadLine()
+        Try
+            While (docLine IsNot Nothing)
+                docLine = output.ReadLine()
 
-            If docLine IsNot Nothing Then
-                Dim value As Integer = 100 / totalFiles.Count * index
-                progressBar.Invoke(Sub() progressBar.Value = value)
-                progressBar.Invoke(Sub() progressBar.Caption = "(5/5) Packing... " + index.ToString + "/" + totalFiles.Count.ToString)
-                progressBar.Invoke(Sub() progressBar.Refresh())
-
-                index = index + 1
-                ' For 10 files this fires once index reaches 9, and the method then waits for
-                ' zipit to exit.
-                If index >= totalFiles.Count - 1 Then
-                    progressBar.Invoke(Sub() progressBar.Caption = "(5/5) Saving file...")
+                If docLine IsNot Nothing Then
+                    Dim value As Integer = 100 / totalFiles.Count * index
+                    progressBar.Invoke(Sub() progressBar.Value = value)
+                    progressBar.Invoke(Sub() progressBar.Caption = "(5/5) Packing... " + index.ToString + "/" + totalFiles.Count.ToString)
                     progressBar.Invoke(Sub() progressBar.Refresh())
-                    proc3.WaitForExit()
+
+                    index = index + 1
+                    ' For 10 files this fires once index reaches 9, and the method then waits for
+                    ' zipit to exit.
+                    If index >= totalFiles.Count - 1 Then
+                        progressBar.Invoke(Sub() progressBar.Caption = "(5/5) Saving file...")
+                        progressBar.Invoke(Sub() progressBar.Refresh())
+                        proc3.WaitForExit()
+                    End If
                 End If
-            End If
-        End While
+            End While
+        Catch ex As Threading.ThreadAbortException
+            ' An aborted conversion stops zipit too, so it holds nothing in packDir while that is
+            ' deleted.
+            If Not proc3.HasExited Then proc3.Kill()
+            proc3.WaitForExit()
+        End Try
 
         If Not proc3.WaitForExit(5000) Then
             proc3.Kill()
