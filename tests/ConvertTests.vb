@@ -71,7 +71,7 @@ Public Class ConvertTests
                 "textures", Folder("armtex.gaf", "gaf"),
                 "gamedata", Folder("help.tdf", "help", "sidedata.tdf", "sides"),
                 "features", Folder("corpses", Folder("armfoo_dead.tdf", "dead"))))
-            ClickConvertUntil(form, Function() Not form.proc.IsAlive)
+            ClickConvertUntil(form, Function() Not form.convertThread.IsAlive)
             Assert.Equal("Finished", form.barConvertProgress.Caption)
         End Using
         Dim archive As Dictionary(Of String, String) = ReadZip(Target)
@@ -102,7 +102,7 @@ Public Class ConvertTests
         Using form As Form1 = NewForm(Folder(
                 "..", Folder("escaped.fbi", "outside"),
                 "units", Folder("armfoo.fbi", "foo", "packed.fbi", "packed")), "packed.fbi")
-            ClickConvertUntil(form, Function() Not form.proc.IsAlive)
+            ClickConvertUntil(form, Function() Not form.convertThread.IsAlive)
             Assert.Equal("Finished", form.barConvertProgress.Caption)
         End Using
         Dim names As New List(Of String)(ReadZip(Target).Keys)
@@ -152,7 +152,7 @@ Public Class ConvertTests
             Threading.Thread.Sleep(500)
             Assert.Equal("Abort", form.btnConvert.Text)
             form.btnConvert.PerformClick()
-            Assert.True(form.proc.Join(10000))
+            Assert.True(form.convertThread.Join(10000))
             ' The update the worker had left for the form's thread does not undo the abort.
             Application.DoEvents()
             Assert.Equal("Aborted", form.barConvertProgress.Caption)

@@ -117,7 +117,7 @@ Public Class Form1
     ''' one.
     ''' </summary>
     Public runningConvertor As Boolean = False
-    Public proc As Thread
+    Public convertThread As Thread
     ''' <summary>
     ''' The same button starts or aborts. It stays disabled during the start-up cleanup and is
     ''' re-enabled as "Abort" just before the worker starts.
@@ -155,15 +155,15 @@ Public Class Form1
             If Directory.Exists(Application.StartupPath & "\base") Then Directory.CreateDirectory(Application.StartupPath & "\base")
             btnConvert.Enabled = True
             runningConvertor = True
-            proc = New Thread(AddressOf ConvertTA2Spring)
-            proc.Start()
+            convertThread = New Thread(AddressOf ConvertTA2Spring)
+            convertThread.Start()
         Else
             ' The worker stops wherever it is, so the partly built units and base folders are
             ' deleted below, once it has stopped and the update it had queued for this thread has
             ' run.
-            proc.Abort()
+            convertThread.Abort()
             btnConvert.Enabled = False
-            proc.Join()
+            convertThread.Join()
             Application.DoEvents()
             Refresh()
             lblWorkingFile.Text = ""
@@ -212,41 +212,41 @@ Public Class Form1
         Invoke(Sub() barConvertProgress.Caption = "Starting...")
         Invoke(Sub() barConvertProgress.Refresh())
 
-        Dim psyd As ArrayList = ZipController.GetFilesInZip(txtBaseMod.Text)
+        Dim baseFiles As ArrayList = ZipController.GetFilesInZip(txtBaseMod.Text)
 
         Dim fileName As String
 
 
-        ZipController.UnzipAll(txtBaseMod.Text, "base", psyd, barConvertProgress, lblWorkingFile)
+        ZipController.UnzipAll(txtBaseMod.Text, "base", baseFiles, barConvertProgress, lblWorkingFile)
 
 
-        Dim cProgram, cSubProgram As Integer
-        For cProgram = 0 To lstFiles.Items.Count - 1
-            fileName = CType(lstFiles.Items.Item(cProgram), String)
+        Dim packageIndex, entryIndex As Integer
+        For packageIndex = 0 To lstFiles.Items.Count - 1
+            fileName = CType(lstFiles.Items.Item(packageIndex), String)
             Dim fInf As New FileInfo(fileName)
             Dim shortFname As String = fInf.Name
-            Dim Files2 As ArrayList = hpicontrol.GetFileList(fileName, """""")
+            Dim packageFiles As ArrayList = hpicontrol.GetFileList(fileName, """""")
             If Directory.Exists(Application.StartupPath & "\units\") Then Directory.CreateDirectory(Application.StartupPath & "\units\")
-            For cSubProgram = 0 To Files2.Count - 1
+            For entryIndex = 0 To packageFiles.Count - 1
                 ' Each package gets an equal share of the bar, whatever its size. With 2 packages,
                 ' package 1 and entry 2 of 4, the value is 50*1 + 50/4*2 = 75. An empty package
                 ' never enters this loop, so Count = 0 is never a divisor.
-                Dim percDone As Integer = ((100 / lstFiles.Items.Count) * cProgram + (100 / lstFiles.Items.Count) / Files2.Count * cSubProgram)
+                Dim percDone As Integer = ((100 / lstFiles.Items.Count) * packageIndex + (100 / lstFiles.Items.Count) / packageFiles.Count * entryIndex)
                 Invoke(Sub() barConvertProgress.Value = percDone)
                 Invoke(Sub() barConvertProgress.Caption = "(2/5) Extract Units... " & percDone & "%")
                 ' Entries whose resolved path falls outside units\, such as ones climbing with
                 ' "..\", are never written. The bar turns red and the entry name stays on show.
-                If Not IsInsideFolder(Application.StartupPath & "\units\", Application.StartupPath & "\units\" + Files2.Item(cSubProgram).fileName) Then
-                    Invoke(Sub() lblWorkingFile.Text = Files2.Item(cSubProgram).fileName)
+                If Not IsInsideFolder(Application.StartupPath & "\units\", Application.StartupPath & "\units\" + packageFiles.Item(entryIndex).fileName) Then
+                    Invoke(Sub() lblWorkingFile.Text = packageFiles.Item(entryIndex).fileName)
                     Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Red)
-                ElseIf Files2.Item(cSubProgram).IsDir Then
-                    Invoke(Sub() lblWorkingFile.Text = Files2.Item(cSubProgram).fileName)
+                ElseIf packageFiles.Item(entryIndex).isDir Then
+                    Invoke(Sub() lblWorkingFile.Text = packageFiles.Item(entryIndex).fileName)
 
-                    hpicontrol.RecurCreateFolder(Application.StartupPath & "\units\" + Files2.Item(cSubProgram).fileName, False)
+                    hpicontrol.RecurCreateFolder(Application.StartupPath & "\units\" + packageFiles.Item(entryIndex).fileName, False)
                     Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Green)
                 Else
-                    Invoke(Sub() lblWorkingFile.Text = Files2.Item(cSubProgram).fileName)
-                    If hpicontrol.ExtractFile(fileName, Files2.Item(cSubProgram).fileName, Application.StartupPath & "\units\" + Files2.Item(cSubProgram).fileName) = False Then
+                    Invoke(Sub() lblWorkingFile.Text = packageFiles.Item(entryIndex).fileName)
+                    If hpicontrol.ExtractFile(fileName, packageFiles.Item(entryIndex).fileName, Application.StartupPath & "\units\" + packageFiles.Item(entryIndex).fileName) = False Then
                         Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Red)
                     Else
                         Invoke(Sub() barConvertProgress.ColorProgressBar = Color.Green)
@@ -565,7 +565,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMODDescription.TextChanged
+    Private Sub txtMODDescription_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMODDescription.TextChanged
         checkValidNames()
     End Sub
 
