@@ -223,8 +223,6 @@ Public Class Form1
         Dim packageIndex, entryIndex As Integer
         For packageIndex = 0 To lstFiles.Items.Count - 1
             fileName = CType(lstFiles.Items.Item(packageIndex), String)
-            Dim fInf As New FileInfo(fileName)
-            Dim shortFname As String = fInf.Name
             Dim packageFiles As ArrayList = hpicontrol.GetFileList(fileName, """""")
             If Directory.Exists(Application.StartupPath & "\units\") Then Directory.CreateDirectory(Application.StartupPath & "\units\")
             For entryIndex = 0 To packageFiles.Count - 1
@@ -263,7 +261,7 @@ Public Class Form1
         Dim totalFixesRequired As Integer = 4
         
         Dim curFix As Integer = 0
-        Dim dirInf, dirInfo2 As DirectoryInfo
+        Dim dirInf As DirectoryInfo
         Invoke(Sub() barConvertProgress.Value = (100 / totalFixesRequired) * curFix)
         Invoke(Sub() barConvertProgress.Caption = "(3/5) Converting... " & barConvertProgress.Value & "%")
 
@@ -274,8 +272,8 @@ Public Class Form1
         ' A package without weapons gets an empty units\weapons, so GetFiles has a folder to list.
         If Not dirInf.Exists Then dirInf.Create()
         For Each tdfFile In dirInf.GetFiles("*.tdf")
-            Dim inpfile, outfile As StreamReader
-            Dim ist, ost As StreamWriter
+            Dim inpfile As StreamReader
+            Dim ost As StreamWriter
             inpfile = New StreamReader(tdfFile.FullName)
             ost = New StreamWriter(tdfFile.FullName & ".new")
             Dim linex As String = "a"
