@@ -54,8 +54,8 @@ Module ZipController
                     f.fileSize = c(2)
                     ' The name is built from the seventh token onward, one space between tokens.
                     ' With fewer than seven tokens fileName stays Nothing.
-                    For i As Integer = 4 + 2 To c.Count - 1
-                        If i > 4 + 2 Then f.fileName = f.fileName + " "
+                    For i As Integer = 6 To c.Count - 1
+                        If i > 6 Then f.fileName = f.fileName + " "
                         f.fileName = f.fileName + c(i)
                     Next
 
@@ -138,8 +138,8 @@ Module ZipController
                     Next
                     If c.Count >= 4 Then
                         Dim rtnFileName As String = ""
-                        For i As Integer = 4 + 2 To c.Count - 1
-                            If i > 4 + 2 Then rtnFileName = rtnFileName + " "
+                        For i As Integer = 6 To c.Count - 1
+                            If i > 6 Then rtnFileName = rtnFileName + " "
                             rtnFileName = rtnFileName + c(i)
                         Next
 
